@@ -1,4 +1,4 @@
-Partial Class CityDictionarydelete
+Partial Public Class CityDictionarydelete
     Inherits AspNetMaker9_Travel_System_Centralized
 
     '
