@@ -16,7 +16,12 @@ function ew_Form(id) {
 	this.Form = null;
 	this.ValidateRequired = true;
 	this.ValidateForm = function(fobj) { return true; };
-	this.Init = function() { this.Form = document.getElementById(this.ID); };
+	// The form's own name hides the page object in its onsubmit handler, so the form passes ValidateForm on
+	this.Init = function() {
+		var self = this;
+		this.Form = document.getElementById(this.ID);
+		this.Form.ValidateForm = function(fobj) { return self.ValidateForm(fobj); };
+	};
 }
 
 // Has the element a value
