@@ -26,7 +26,7 @@ Namespace ASP
         <System.Diagnostics.DebuggerNonUserCode()>
         Private Sub __BuildControlTree(ByVal __ctrl As masterpage_master)
             Dim parser As IParserAccessor = __ctrl
-            parser.AddParsedSubObject(New LiteralControl("<!DOCTYPE html>" & vbCrLf & "<html>" & vbCrLf & "<head>" & vbCrLf & vbTab & "<title>Travel System Centralized</title>" & vbCrLf & vbTab & "<meta http-equiv=""Content-Type"" content=""text/html; charset=utf-8"" />" & vbCrLf))
+            parser.AddParsedSubObject(New LiteralControl("<!DOCTYPE html>" & vbCrLf & "<html>" & vbCrLf & "<head>" & vbCrLf & vbTab & "<title>Travel System Centralized</title>" & vbCrLf & vbTab & "<meta http-equiv=""Content-Type"" content=""text/html; charset=utf-8"" />" & vbCrLf & vbTab & "<style type=""text/css"">.ewTableHighlightRow td { background-color: #ffffcc; }</style>" & vbCrLf))
             ' Exports (export=...) get no scripts
             If AspNetMaker9_Travel_System_Centralized.ew_Empty(Me.Request.QueryString("export")) Then
                 parser.AddParsedSubObject(New LiteralControl(vbTab & "<script type=""text/javascript"" src=""ckeditor/ckeditor.js""></script>" & vbCrLf & vbTab & "<script type=""text/javascript"" src=""ew.js""></script>" & vbCrLf))

@@ -31,5 +31,25 @@ Partial Public Class AspNetMaker9_Travel_System_Centralized
             CompanyID = AddField("CompanyID")
             UserTypeID = AddField("UserTypeID")
         End Sub
+
+        ' Start record number of the list, kept in session
+        Public Property StartRecordNumber() As Integer
+            Get
+                Return ew_ConvertToInt(ew_Session(EW_PROJECT_NAME & "_" & TableVar & "_start"))
+            End Get
+            Set(ByVal v As Integer)
+                ew_Session(EW_PROJECT_NAME & "_" & TableVar & "_start") = v
+            End Set
+        End Property
+
+        ' Records per page of the list, kept in session (0 if not set)
+        Public Property RecordsPerPage() As Integer
+            Get
+                Return ew_ConvertToInt(ew_Session(EW_PROJECT_NAME & "_" & TableVar & "_RecPerPage"))
+            End Get
+            Set(ByVal v As Integer)
+                ew_Session(EW_PROJECT_NAME & "_" & TableVar & "_RecPerPage") = v
+            End Set
+        End Property
     End Class
 End Class

@@ -91,7 +91,7 @@ Partial Public Class AspNetMaker9_Travel_System_Centralized
 
     ' Query string value ("" if missing)
     Public Shared Function ew_Get(ByVal name As String) As String
-        Return Convert.ToString(HttpContext.Current.Request.QueryString(name))
+        Return If(HttpContext.Current.Request.QueryString(name), "")
     End Function
 
     ' Form value ("" if missing)
