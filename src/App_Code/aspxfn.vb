@@ -221,12 +221,6 @@ Partial Public Class AspNetMaker9_Travel_System_Centralized
             End Get
         End Property
 
-        Public ReadOnly Property PageID() As String
-            Get
-                Return m_PageID
-            End Get
-        End Property
-
         Public ReadOnly Property PageObjName() As String
             Get
                 Return m_PageObjName
@@ -381,7 +375,6 @@ Partial Public Class AspNetMaker9_Travel_System_Centralized
         Public Visible As Boolean = True
         Public [ReadOnly] As Boolean = False
         Public CurrentValue As Object
-        Public FormValue As Object
         Public SessionValue As Object
         Public ViewValue As Object
         Public EditValue As Object
