@@ -729,6 +729,7 @@ Partial Public Class CityDictionarydelete
                         CityDictionary.Delete(row) ' Delete
                     Catch ex As Exception
                         FailureMessage = ex.Message
+                        Conn.RollbackTrans() ' Rollback changes
                         Return False
                     End Try
                     If (ew_NotEmpty(sKey)) Then sKey &= ", "

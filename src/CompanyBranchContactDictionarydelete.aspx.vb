@@ -686,6 +686,7 @@ Partial Public Class CompanyBranchContactDictionarydelete
                         CompanyBranchContactDictionary.Delete(row) ' Delete
                     Catch ex As Exception
                         FailureMessage = ex.Message
+                        Conn.RollbackTrans() ' Rollback changes
                         Return False
                     End Try
                     If (ew_NotEmpty(sKey)) Then sKey &= ", "

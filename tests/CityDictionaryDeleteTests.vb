@@ -36,6 +36,26 @@ Public Class CityDictionaryDeleteTests
     End Sub
 
     <Fact>
+    Public Sub ARowThatCannotGoKeepsTheWholeSelection()
+        ' Paris cannot be deleted, as if another table referred to it
+        m_Site.Scalar("CREATE TRIGGER ParisInUse BEFORE DELETE ON CityDictionary WHEN OLD.DictionaryID = 3 BEGIN SELECT RAISE(ABORT, 'Paris is in use'); END")
+        Try
+            Dim b As Browser = m_Site.NewBrowser()
+            b.SignIn("admin", "master")
+            Dim r As Browser.Answer = b.Post("CityDictionarydelete.aspx", "a_delete", "D", "key_m", "1", "key_m", "3")
+            Assert.Equal(200, r.Status)
+            Assert.Contains("Paris is in use", r.Body)
+            Assert.Contains("<div>Cairo</div>", r.Body)
+            ' The next delete on the site is its own whole
+            r = b.Post("CityDictionarydelete.aspx", "a_delete", "D", "key_m", "3")
+            Assert.Contains("Paris is in use", r.Body)
+        Finally
+            m_Site.Scalar("DROP TRIGGER ParisInUse")
+        End Try
+        Assert.Equal(3, Count("1, 2, 3"))
+    End Sub
+
+    <Fact>
     Public Sub UserWithoutDeleteRightGoesToTheList()
         Dim b As Browser = m_Site.NewBrowser()
         b.SignIn("viewer", "viewer")
