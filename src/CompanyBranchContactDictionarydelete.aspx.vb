@@ -486,7 +486,6 @@ Partial Public Class CompanyBranchContactDictionarydelete
                     End If
                     sSqlWrk &= " ORDER BY [LanguageName] Asc"
                     drWrk = Conn.GetTempDataReader(sSqlWrk)
-                    ' share the ID.
                     If drWrk.Read Then
                         CompanyBranchContactDictionary.LanguageID.ViewValue = drWrk("LanguageName")
                     Else
@@ -516,7 +515,6 @@ Partial Public Class CompanyBranchContactDictionarydelete
 
                 ' UserID_Add
                 If ew_NotEmpty(CompanyBranchContactDictionary.UserID_Add.CurrentValue) Then
-                    ' itself is shown.
                     sFilterWrk = "[UserID] = " & ew_AdjustSql(CompanyBranchContactDictionary.UserID_Add.CurrentValue) & ""
                     sSqlWrk = "SELECT [FullName] FROM [dbo].[Users]"
                     sWhereWrk = ""
