@@ -61,7 +61,7 @@ Namespace ASP
             __w.Write(Language.Phrase("Delete"))
             __w.Write("&nbsp;")
             __w.Write(Language.Phrase("TblTypeTABLE"))
-            __w.Write(DirectCast(CompanyBranchContactDictionary, AspNetMaker9_Travel_System_Centralized.cTable).TableCaption)
+            __w.Write(CompanyBranchContactDictionary.TableCaption)
             __w.Write("</p>" & vbCrLf & "<p class=""aspnetmaker""><a href=""")
             __w.Write(CompanyBranchContactDictionary.ReturnUrl)
             __w.Write(""">")
@@ -72,9 +72,8 @@ Namespace ASP
             ' The form has no action attribute, so it posts back to this page's own URL. The
             ' hidden t and a_delete fields travel with the keys.
             __w.Write(vbCrLf & "<form method=""post"">" & vbCrLf & "<p />" & vbCrLf & "<input type=""hidden"" name=""t"" id=""t"" value=""CompanyBranchContactDictionary"" />" & vbCrLf & "<input type=""hidden"" name=""a_delete"" id=""a_delete"" value=""D"" />" & vbCrLf)
-            Dim key As Object
             Dim keyValue As String
-            For Each key In CompanyBranchContactDictionary_delete.RecKeys
+            For Each key As Object In CompanyBranchContactDictionary_delete.RecKeys
                 ' A composite key arrives as a string array and is joined into one value. For
                 ' example, the parts "3" and "en" become "3,en". Each record adds its own key_m
                 ' field, so the post carries one key_m value per selected record.
@@ -86,7 +85,7 @@ Namespace ASP
                 __w.Write(""" />" & vbCrLf)
             Next
             __w.Write(vbCrLf & "<table class=""ewGrid""><tr><td class=""ewGridContent"">" & vbCrLf & "<div class=""ewGridMiddlePanel"">" & vbCrLf & "<table cellspacing=""0"" class=""ewTable ewTableSeparate"">" & vbCrLf)
-            __w.Write(DirectCast(CompanyBranchContactDictionary, AspNetMaker9_Travel_System_Centralized.cTable).TableCustomInnerHtml)
+            __w.Write(CompanyBranchContactDictionary.TableCustomInnerHtml)
             ' Header order must match the cell order in each row below. There are nine columns:
             ' LanguageID, Title, Details, Sort, Show, UserID_Add, Date_Add, UserID_Edit,
             ' Date_Edit.
@@ -116,38 +115,38 @@ Namespace ASP
                 ' The order matters here. RowAttributes and the cell attributes written below are
                 ' read only after ResetAttrs, RowType, LoadRowValues and RenderRow have run for
                 ' this row.
-                DirectCast(CompanyBranchContactDictionary, AspNetMaker9_Travel_System_Centralized.cTable).ResetAttrs()
-                DirectCast(CompanyBranchContactDictionary, AspNetMaker9_Travel_System_Centralized.cTable).RowType = 1
+                CompanyBranchContactDictionary.ResetAttrs()
+                CompanyBranchContactDictionary.RowType = 1
                 CompanyBranchContactDictionary_delete.LoadRowValues(CompanyBranchContactDictionary_delete.Recordset)
                 CompanyBranchContactDictionary_delete.RenderRow()
                 __w.Write(vbCrLf & vbTab & "<tr")
-                __w.Write(DirectCast(CompanyBranchContactDictionary, AspNetMaker9_Travel_System_Centralized.cTable).RowAttributes)
+                __w.Write(CompanyBranchContactDictionary.RowAttributes)
                 __w.Write(">" & vbCrLf & vbTab & vbTab & "<td")
-                __w.Write(CObj(CompanyBranchContactDictionary.LanguageID.CellAttributes))
+                __w.Write(CompanyBranchContactDictionary.LanguageID.CellAttributes)
                 __w.Write(">" & vbCrLf & "<div")
-                __w.Write(CObj(CompanyBranchContactDictionary.LanguageID.ViewAttributes))
+                __w.Write(CompanyBranchContactDictionary.LanguageID.ViewAttributes)
                 __w.Write(">")
                 __w.Write(CompanyBranchContactDictionary.LanguageID.ListViewValue)
                 __w.Write("</div>" & vbCrLf & "</td>" & vbCrLf & vbTab & vbTab & "<td")
-                __w.Write(CObj(CompanyBranchContactDictionary.Title.CellAttributes))
+                __w.Write(CompanyBranchContactDictionary.Title.CellAttributes)
                 __w.Write(">" & vbCrLf & "<div")
-                __w.Write(CObj(CompanyBranchContactDictionary.Title.ViewAttributes))
+                __w.Write(CompanyBranchContactDictionary.Title.ViewAttributes)
                 __w.Write(">")
                 __w.Write(CompanyBranchContactDictionary.Title.ListViewValue)
                 __w.Write("</div>" & vbCrLf & "</td>" & vbCrLf & vbTab & vbTab & "<td")
-                __w.Write(CObj(CompanyBranchContactDictionary.Details.CellAttributes))
+                __w.Write(CompanyBranchContactDictionary.Details.CellAttributes)
                 __w.Write(">" & vbCrLf & "<div")
-                __w.Write(CObj(CompanyBranchContactDictionary.Details.ViewAttributes))
+                __w.Write(CompanyBranchContactDictionary.Details.ViewAttributes)
                 __w.Write(">")
                 __w.Write(CompanyBranchContactDictionary.Details.ListViewValue)
                 __w.Write("</div>" & vbCrLf & "</td>" & vbCrLf & vbTab & vbTab & "<td")
-                __w.Write(CObj(CompanyBranchContactDictionary.Sort.CellAttributes))
+                __w.Write(CompanyBranchContactDictionary.Sort.CellAttributes)
                 __w.Write(">" & vbCrLf & "<div")
-                __w.Write(CObj(CompanyBranchContactDictionary.Sort.ViewAttributes))
+                __w.Write(CompanyBranchContactDictionary.Sort.ViewAttributes)
                 __w.Write(">")
                 __w.Write(CompanyBranchContactDictionary.Sort.ListViewValue)
                 __w.Write("</div>" & vbCrLf & "</td>" & vbCrLf & vbTab & vbTab & "<td")
-                __w.Write(CObj(CompanyBranchContactDictionary.Show.CellAttributes))
+                __w.Write(CompanyBranchContactDictionary.Show.CellAttributes)
                 __w.Write(">" & vbCrLf)
                 ' The check is a text match on "1". Any other value leaves the box unchecked,
                 ' including Nothing, which Convert.ToString turns into an empty string.
@@ -163,27 +162,27 @@ Namespace ASP
                     __w.Write(""" onclick=""this.form.reset();"" disabled=""disabled"" />" & vbCrLf)
                 End If
                 __w.Write("</td>" & vbCrLf & vbTab & vbTab & "<td")
-                __w.Write(CObj(CompanyBranchContactDictionary.UserID_Add.CellAttributes))
+                __w.Write(CompanyBranchContactDictionary.UserID_Add.CellAttributes)
                 __w.Write(">" & vbCrLf & "<div")
-                __w.Write(CObj(CompanyBranchContactDictionary.UserID_Add.ViewAttributes))
+                __w.Write(CompanyBranchContactDictionary.UserID_Add.ViewAttributes)
                 __w.Write(">")
                 __w.Write(CompanyBranchContactDictionary.UserID_Add.ListViewValue)
                 __w.Write("</div>" & vbCrLf & "</td>" & vbCrLf & vbTab & vbTab & "<td")
-                __w.Write(CObj(CompanyBranchContactDictionary.Date_Add.CellAttributes))
+                __w.Write(CompanyBranchContactDictionary.Date_Add.CellAttributes)
                 __w.Write(">" & vbCrLf & "<div")
-                __w.Write(CObj(CompanyBranchContactDictionary.Date_Add.ViewAttributes))
+                __w.Write(CompanyBranchContactDictionary.Date_Add.ViewAttributes)
                 __w.Write(">")
                 __w.Write(CompanyBranchContactDictionary.Date_Add.ListViewValue)
                 __w.Write("</div>" & vbCrLf & "</td>" & vbCrLf & vbTab & vbTab & "<td")
-                __w.Write(CObj(CompanyBranchContactDictionary.UserID_Edit.CellAttributes))
+                __w.Write(CompanyBranchContactDictionary.UserID_Edit.CellAttributes)
                 __w.Write(">" & vbCrLf & "<div")
-                __w.Write(CObj(CompanyBranchContactDictionary.UserID_Edit.ViewAttributes))
+                __w.Write(CompanyBranchContactDictionary.UserID_Edit.ViewAttributes)
                 __w.Write(">")
                 __w.Write(CompanyBranchContactDictionary.UserID_Edit.ListViewValue)
                 __w.Write("</div>" & vbCrLf & "</td>" & vbCrLf & vbTab & vbTab & "<td")
-                __w.Write(CObj(CompanyBranchContactDictionary.Date_Edit.CellAttributes))
+                __w.Write(CompanyBranchContactDictionary.Date_Edit.CellAttributes)
                 __w.Write(">" & vbCrLf & "<div")
-                __w.Write(CObj(CompanyBranchContactDictionary.Date_Edit.ViewAttributes))
+                __w.Write(CompanyBranchContactDictionary.Date_Edit.ViewAttributes)
                 __w.Write(">")
                 __w.Write(CompanyBranchContactDictionary.Date_Edit.ListViewValue)
                 __w.Write("</div>" & vbCrLf & "</td>" & vbCrLf & vbTab & "</tr>" & vbCrLf)
